@@ -14,7 +14,7 @@ Imports IKS.DTM.FDT.Runtime
 ''' must stay fixed.
 ''' </summary>
 <CLSCompliant(False)> _
-<ComClass(CDtmGUIControl.ClassId, CDtmGUIControl.InterfaceId, CDtmGUIControl.EventsId), Guid(ClassId), ProgId("ha45d701_1_00.CDtmGUIControl")> _
+<ComClass(CDtmGUIControl.ClassId, CDtmGUIControl.InterfaceId, CDtmGUIControl.EventsId), ProgId("ha45d701_1_00.CDtmGUIControl")> _
 <ComVisible(True)> _
 Public Class CDtmGUIControl
 

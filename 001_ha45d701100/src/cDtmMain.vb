@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports IKS.DTM.FDT.Runtime
 
-<ComClass(CDtmMain.ClassId, CDtmMain.InterfaceId, CDtmMain.EventsId), Guid(ClassId), ProgId("ha45d701_1_00.CDtmMain")> _
+<ComClass(CDtmMain.ClassId, CDtmMain.InterfaceId, CDtmMain.EventsId), ProgId("ha45d701_1_00.CDtmMain")> _
 <ComVisible(True)> _
 <CLSCompliant(False)> _
 Public Class CDtmMain

@@ -50,6 +50,7 @@ Public Class CExportImport_3
 	Dim m_ServicePasswordEntered As Boolean
 	Dim m_MasterPasswordEntered As Boolean
 	Dim m_IsThisConfigAnOldVersion As Boolean
+	Dim m_ESRawData As String
 	Private m_FunctionArguments As IFunctionArgument()
 
 	Friend WithEvents HBT_1 As CHartBlockTransfer
@@ -327,6 +328,7 @@ Public Class CExportImport_3
 		myFileIdentification(0) = C_FILE_IDENTIFICATION
 		myFileIdentification(1) = txtFileComment.Text
 		myFileIdentification(2) = txtDeviceDescr.Text
+		l_Dev.EmptySpectrum = m_ESRawData
 		l_Dev.ExportData(a_FileName, myFileIdentification, txtCommentBlock.Text, m_FunctionArguments)
 
 		l_result = True
@@ -729,6 +731,7 @@ Public Class CExportImport_3
 					cbCalibData.Checked = False
 					txtFileComment.Text = ""
 					txtCommentBlock.Text = ""
+					m_ESRawData = Nothing
 
 					If l_Tag = "Next" Then
 						If AppEnvironment.PrivateDialogEnabled = True Then
@@ -749,9 +752,10 @@ Public Class CExportImport_3
 									End If
 								Else
 									' Export skips the data selection and goes straight to the
-									' file header step.
-									a_NewState = eState.Step2            'Go to the next state
+									' file header step, unless step 1 first reads the empty spectrum.
+									a_NewState = If(cbxExportES.Checked, eState.Step1, eState.Step2)
 									State = a_NewState
+									If cbxExportES.Checked Then HBT_1.StartJob()
 								End If
 							End If
 						Else
@@ -885,6 +889,7 @@ Public Class CExportImport_3
 					Case CHartBlockTransfer.eESDataTest.ES_Correct, _
 						 CHartBlockTransfer.eESDataTest.ES_NotExist
 
+						m_ESRawData = l_RawData
 						m_ActualState = eState.Step2
 						Me.State = eState.Step2
 				End Select

@@ -221,7 +221,7 @@ Partial Public Class CMeasurementValues
     ''' The name of the control (this is for instance used for saving information in the Windows Registry
     ''' </summary>
     ''' <remarks>The name of the control must be unique among controls and should never be changed when the control is released</remarks>
-    Public ReadOnly Property ControlName() As String Implements IDeviceTrendControl.ControlName, IDtmControlBase.ControlName
+    Public ReadOnly Property ControlName() As String Implements IDeviceTrendControl.ControlName
         Get
             Return MY_NAME
         End Get
@@ -492,6 +492,6 @@ Partial Public Class CMeasurementValues
 
     End Sub
 #End Region
-    Public Event ScaleChanged() Implements IDeviceTrendControl.ScaleChanged
+    Public Event ScaleChanged(ByVal a_XAxisData As CDeviceTrendStructures.SXAxisConfigData) Implements IDeviceTrendControl.ScaleChanged
 
 End Class

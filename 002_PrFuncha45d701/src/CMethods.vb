@@ -1,6 +1,6 @@
 Option Strict On
 Option Explicit On
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 ''' <summary>
 ''' Every method in this class builds a new control on each call and caches nothing, so screens

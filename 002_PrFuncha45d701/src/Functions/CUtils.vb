@@ -374,7 +374,7 @@ Namespace Functions
                 Dim reste As Double
                 Dim reste2 As Double
                 Try
-                    reste = Convert.ToDouble(a_args(1))
+                    reste = Convert.ToDouble(a_args(1).Value)
                     reste2 = reste
                     ' Splits whole days, then hours, then minutes. Int floors each part and
                     ' fractional seconds are dropped. For example 90061 gives "1D  1H  1'  1'' ",
