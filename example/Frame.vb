@@ -159,8 +159,9 @@ Public Module Frame
 
     ''' <summary>Shows the control; when it has new values they go into the arguments and the argument file.</summary>
     Private Sub ShowControl(ByVal a_Control As IExternGUIControl, ByVal a_Args() As IFunctionArgument, ByVal a_Env As IAppEnvironment, ByVal a_File As String)
-        Dim l_View As Control = CType(a_Control, Control)
-        Dim l_Form As New Form With {.Text = l_View.Text, .ClientSize = l_View.Size}
+        Dim l_View As ScrollableControl = CType(a_Control, ScrollableControl)
+        Dim l_Form As New Form With {.Text = l_View.Text}
+        l_Form.ClientSize = New Size(Math.Max(l_View.Width, l_View.AutoScrollMinSize.Width), Math.Max(l_View.Height, l_View.AutoScrollMinSize.Height))
         l_View.Dock = DockStyle.Fill
         l_Form.Controls.Add(l_View)
         AddHandler a_Control.UpdateData, Sub(c)

@@ -184,6 +184,7 @@ Public Class ExportImportTests
         Dim l_Env As New CTestEnvironment With {.CommunicationSetting = New IKS.Communication.CCommunication(a_DeviceFile)}
         Dim l_Wizard As CExportImport_3 = Open(l_Args, l_Env)
         l_Wizard.rbActionExport.Checked = True
+        Assert.True(l_Wizard.cbxExportES.Visible AndAlso l_Wizard.cbxExportES.Enabled)
         l_Wizard.cbxExportES.Checked = True
         Using New CModalAnswers(a_File)
             Click(l_Wizard, "Next")

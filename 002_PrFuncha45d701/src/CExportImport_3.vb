@@ -203,6 +203,7 @@ Public Class CExportImport_3
 					' The empty spectrum option is offered only when the first argument has a
 					' communication item. When disabled it is also unticked, so an earlier tick is
 					' not carried along.
+					cbxExportES.Visible = True
 					cbxExportES.Enabled = If(m_FunctionArguments(0).CommunicationItem = "", False, True)
 					If cbxExportES.Enabled = False Then cbxExportES.Checked = False
 					lbl_ExportInfo.Visible = True
