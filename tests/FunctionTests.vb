@@ -5,10 +5,6 @@ Public Class FunctionTests
 
     Private ReadOnly m_Env As New CTestEnvironment
 
-    Private Shared Function Values(ByVal a_Args() As IFunctionArgument) As String()
-        Return a_Args.Select(Function(a) a.Value).ToArray
-    End Function
-
     <Fact>
     Public Sub SetResetSupressFrameMessages_CopiesArgument1IntoArgument0()
         Dim l_Args() As IFunctionArgument = Args("0", "1")

@@ -150,7 +150,7 @@ Friend Class CRecordsFile
     ''' <summary>The text of the comment block, "" when there is none.</summary>
     Friend ReadOnly Property CommentData() As String
         Get
-            Dim l_Comment As CRecordsDataBlock.T_COMMENT_DATA
+            Dim l_Comment As New CRecordsDataBlock.T_COMMENT_DATA
             For Each l_Block As CRecordsDataBlock In m_Blocks
                 If l_Block.GetBlockData(l_Comment) Then Return l_Comment.TextString
             Next
@@ -160,7 +160,7 @@ Friend Class CRecordsFile
 
     ''' <summary>The first configuration block; an empty structure when there is none.</summary>
     Friend Function Configuration() As CDeviceTrendStructures.SConfiguration
-        Dim l_Configuration As CDeviceTrendStructures.SConfiguration
+        Dim l_Configuration As New CDeviceTrendStructures.SConfiguration
         For Each l_Block As CRecordsDataBlock In m_Blocks
             If l_Block.GetBlockData(l_Configuration) Then Exit For
         Next
@@ -169,7 +169,7 @@ Friend Class CRecordsFile
 
     ''' <summary>The first conversion table; an empty structure when there is none.</summary>
     Friend Function Conversion() As CDeviceTrendStructures.SConversion
-        Dim l_Conversion As CDeviceTrendStructures.SConversion
+        Dim l_Conversion As New CDeviceTrendStructures.SConversion
         For Each l_Block As CRecordsDataBlock In m_Blocks
             If l_Block.BlockId = CRecordsDataBlock.eBlockID.ConversionData Then
                 l_Block.GetBlockData(l_Conversion)
