@@ -97,7 +97,7 @@ Public Class CErrorTrendArea
     End Sub
 
     ''' <summary>Shows a_Factor times as many readings as now, at least one.</summary>
-    Friend Sub Zoom(ByVal a_Factor As Double)
+    Private Sub Zoom(ByVal a_Factor As Double)
         Dim l_First, l_Count As Integer
         GetView(l_First, l_Count)
         RaiseEvent ScaleChanged(Math.Max(1, Math.Round(Math.Max(1, l_Count) * a_Factor)), l_First)
