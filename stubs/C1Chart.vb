@@ -140,7 +140,8 @@ Namespace C1.Win.C1Chart
             Dim l_Width As Integer = ClientSize.Width - 8
             Using l_Bold As New Font(Font, FontStyle.Bold)
                 For l_Index As Integer = 0 To l_Values.Count - 1
-                    Dim l_Bar As Integer = CInt(Math.Min(100, Math.Max(0, l_Values(l_Index))) * l_Width / 100)
+                    ' A value that is no number (NaN) is drawn as no bar.
+                    Dim l_Bar As Integer = If(Double.IsNaN(l_Values(l_Index)), 0, CInt(Math.Min(100, Math.Max(0, l_Values(l_Index))) * l_Width / 100))
                     Dim l_Y As Integer = l_Top + l_Index * l_Row
                     e.Graphics.FillRectangle(Brushes.LightSkyBlue, 4, l_Y + 2, l_Bar, l_Row - 4)
                     If l_Index < ChartLabels.LabelsCollection.Count Then

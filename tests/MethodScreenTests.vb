@@ -39,15 +39,20 @@ Public Class MethodScreenTests
         Dim l_Args() As IFunctionArgument = Args("1", "x")
         Dim l_Env As New CTestEnvironment
         Dim l_Screen As CPassWord = CType(Open("MethodPasswords", l_Args, l_Env), CPassWord)
+        Dim l_Value As TextBox = CType(l_Screen.Controls.Find("txtValue1", True).Single, TextBox)
 
+        l_Value.Text = "y"
         l_Screen.txtAccessCode.Text = "123456"
         Click(l_Screen, "Finish")
         Assert.Equal("1", l_Args(0).Value)
         Assert.Equal("The password is incorrect.", l_Env.Messages.Single)
+        Click(l_Screen, "Cancel")
+        Assert.Equal("x", l_Value.Text)
 
         l_Screen.txtAccessCode.Text = "121314"
         Click(l_Screen, "Finish")
         Assert.Equal("2", l_Args(0).Value)
+        Assert.Equal("x", l_Args(1).Value)
 
         l_Screen.txtAccessCode.Text = "434241"
         Click(l_Screen, "Finish")

@@ -747,7 +747,7 @@ Public Class CExportImport_3
 									' shown.
 									txtDeviceDescr.Text = ""
 									If UploadDataFromFile(m_FileName) = False Then
-										AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_FileIsCorrupted"), "ExpImp_Header", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+										AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_FileIsCorrupted"), Translator.GetEntry("ExpImp_Header"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
 										a_NewState = eState.Step0             'Stay on the same state
 										State = a_NewState
 									End If
@@ -760,7 +760,7 @@ Public Class CExportImport_3
 								End If
 							End If
 						Else
-							AppEnvironment.ShowMessage(Translator.GetEntry("msg_PrivateDialogDisabled"), "ExpImp_Header", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+							AppEnvironment.ShowMessage(Translator.GetEntry("msg_PrivateDialogDisabled"), Translator.GetEntry("ExpImp_Header"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 							a_NewState = eState.Step0             'Stay on the same state
 							State = a_NewState
 						End If

@@ -46,7 +46,7 @@ Public Class CMethodPage
         End Get
     End Property
 
-    ''' <summary>Runs on Finish after the edited values are taken; False keeps them from the frame.</summary>
+    ''' <summary>Runs on Finish after the edited values are taken; False keeps them from the frame and from the page.</summary>
     Protected Overridable Function FinishAccepted() As Boolean
         Return True
     End Function
@@ -60,10 +60,19 @@ Public Class CMethodPage
     Protected Overrides Sub StateChanged(ByVal Sender As JALDETO.GUI.Controls.CJaldetoButton, ByVal a_NewState As Integer)
         Select Case CStr(Sender.Tag)
             Case "Finish"
+                Dim l_OldValues(m_ValueBoxes.Count - 1) As String
                 For l_Index As Integer = 0 To m_ValueBoxes.Count - 1
+                    l_OldValues(l_Index) = m_FunctionArguments(l_Index).Value
                     m_FunctionArguments(l_Index).Value = m_ValueBoxes(l_Index).Text
                 Next
-                If FinishAccepted() Then RaiseUpdateDataEvent()
+                If Not FinishAccepted() Then
+                    ' Refused: the page keeps its values, so that Cancel shows them again.
+                    For l_Index As Integer = 0 To m_ValueBoxes.Count - 1
+                        m_FunctionArguments(l_Index).Value = l_OldValues(l_Index)
+                    Next
+                    Exit Sub
+                End If
+                RaiseUpdateDataEvent()
         End Select
         ShowValues()
     End Sub

@@ -7,8 +7,8 @@ Imports IKS.DTM.PrivateFunctions
 ''' one byte a character, filled up with zero bytes:
 '''   0 file identification (16), 16 file comment (32), 48 device description (16),
 '''   64 firmware version converter (16), 80 sensor (16), 96 HMI (16), 112 serial number (16).
-''' Old-version files (identification "OF2200 DATA 1.00") have the same layout, with a 100-byte
-''' configuration block.
+''' Old-version files (identification C_FILE_IDENTIFICATION_OLD_VERSION of CExportImport_3) have the
+''' same layout, with a 100-byte configuration block.
 ''' </summary>
 Friend Class CRecordsFile
 
