@@ -26,8 +26,8 @@ Public Class ExportImportTests
         Return l_Wizard
     End Function
 
-    Private Shared Sub Export(ByVal a_File As String, ByVal a_Args() As IFunctionArgument)
-        Dim l_Wizard As CExportImport_3 = Open(a_Args, New CTestEnvironment)
+    Private Shared Sub Export(ByVal a_File As String, ByVal a_Args() As IFunctionArgument, Optional ByVal a_Env As CTestEnvironment = Nothing)
+        Dim l_Wizard As CExportImport_3 = Open(a_Args, If(a_Env, New CTestEnvironment))
         l_Wizard.rbActionExport.Checked = True
         Using New CModalAnswers(a_File)
             Click(l_Wizard, "Next")
@@ -72,13 +72,31 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
+    Public Sub Export_CharacterAbove255_IsWrittenAsQuestionMark_TableOver30Points_GivesTheExportError()
+        Dim l_File As String = TempFile("dash.cfg")
+        Export(l_File, WizardArgs(4, "LT" & ChrW(&H2013) & "101"))
+        Dim l_Records As New CRecordsFile
+        Assert.True(l_Records.OpenRecords(l_File, New CTestEnvironment))
+        Assert.Equal("LT?101", l_Records.Configuration().Tag.Trim)
+
+        l_File = TempFile("31points.cfg")
+        Dim l_Env As New CTestEnvironment
+        Export(l_File, WizardArgs(64, "31"), l_Env)
+        Assert.False(File.Exists(l_File))
+        Assert.Equal("The file could not be exported.", l_Env.Messages.Single)
+    End Sub
+
+    <Fact>
     Public Sub Import_GivesTheExportedValuesToTheFrame()
         Dim l_File As String = TempFile("roundtrip.cfg")
         Export(l_File, WizardArgs(SourceSlots))
         ' Slot 136 holds a constant in feet (slot 137); the import converts it to the imported metres.
         Dim l_Target() As IFunctionArgument = WizardArgs(136, "10", 137, "44")
         Dim l_Env As New CTestEnvironment
-        FinishImport(StartImport(l_File, l_Target, l_Env))
+        Dim l_Wizard As CExportImport_3 = StartImport(l_File, l_Target, l_Env)
+        ' Closing is refused on step 1, and the import goes on.
+        Assert.False(l_Wizard.Close())
+        FinishImport(l_Wizard)
 
         Dim l_Source() As IFunctionArgument = WizardArgs(SourceSlots)
         For Each l_Slot As Integer In New Integer() {0, 1, 2, 3, 4, 5, 6, 8, 19, 20, 23, 24, 38, 39, 48, 63, 64, 65, 66, 67, 68, 97, 98}
@@ -88,7 +106,7 @@ Public Class ExportImportTests
         Assert.Equal("0", l_Target(16).Value)   ' calibration data, not ticked
         Assert.Equal(3.048, l_Target(136).DoubleValue, 6)
         Assert.Equal(45, l_Target(137).IntValue)
-        Assert.Empty(l_Env.Messages)
+        Assert.Equal("The method is in progress. Finish or cancel it before closing.", l_Env.Messages.Single)
     End Sub
 
     <Fact>

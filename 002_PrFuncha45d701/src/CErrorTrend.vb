@@ -56,8 +56,8 @@ Public Class CErrorTrend
 
         ' Hardware error
         m_ErrorTrends.ErrorTrends(0).Name = "Hardware error"
-        ' These names are fallbacks. SetLanguage overwrites them by index only when it runs after
-        ' this method, so a later SetTrendContainer call puts the English names back.
+        ' These names are fallbacks. SetLanguage overwrites them by index, and SetTrendContainer
+        ' applies a translator set before it.
         m_ErrorTrends.ErrorTrends(0).Type = eFlagType.eft_Error
         ' Level Lost Warning
         m_ErrorTrends.ErrorTrends(1).Name = "Level Lost warning"
@@ -685,9 +685,8 @@ Public Class CErrorTrend
     Public Event ScaleChanged(ByVal a_XAxisData As CDeviceTrendStructures.SXAxisConfigData) Implements IDeviceTrendControl.ScaleChanged
 
     ''' <summary>
-    ''' Order matters. If this runs before SetTrendContainer, only the caption, the menu entry and
-    ''' the area are translated. The flag names then come out in English from
-    ''' CreateErrorTrendStructure until this runs again.
+    ''' If this runs before SetTrendContainer, the flag names are translated there, when
+    ''' CreateErrorTrendStructure has made them.
     ''' </summary>
     Public Sub SetLanguage(ByVal a_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator) Implements IDeviceTrendControl.SetLanguage
 
@@ -775,12 +774,13 @@ Public Class CErrorTrend
     Public Sub SetTrendContainer(ByVal a_Container As IDeviceTrendContainer) Implements IDeviceTrendControl.SetTrendContainer
 
         ' A new container replaces all decoded data and resets the flag names to the English
-        ' defaults.
+        ' defaults, which a translator set before is applied to again.
         m_TrendContainer = a_Container
 
         ' This builds the arrays from the whole container, so the SetNewValues call inside
         ' UpdateControl then finds no new readings and only resizes to the same length.
         CreateErrorTrendStructure()
+        If m_Translator IsNot Nothing Then SetLanguage(m_Translator)
         UpdateControl()
     End Sub
 

@@ -138,10 +138,10 @@ Public Class CExportImport_3
 	End Sub
 
 	Public Overrides Function Close() As Boolean
-		m_FunctionArguments = Nothing
 		' Closing is allowed only on Step0. On any later step a warning is shown and False refuses
 		' the close.
 		If m_ActualState = eState.Step0 Then
+			m_FunctionArguments = Nothing
 			Dispose(True)
 			Return MyBase.Close()
 		Else
@@ -330,9 +330,12 @@ Public Class CExportImport_3
 		myFileIdentification(1) = txtFileComment.Text
 		myFileIdentification(2) = txtDeviceDescr.Text
 		l_Dev.EmptySpectrum = m_ESRawData
-		l_Dev.ExportData(a_FileName, myFileIdentification, txtCommentBlock.Text, m_FunctionArguments)
-
-		l_result = True
+		Try
+			l_Dev.ExportData(a_FileName, myFileIdentification, txtCommentBlock.Text, m_FunctionArguments)
+			l_result = True
+		Catch ex As Exception
+			l_result = False
+		End Try
 
 		Return l_result
 	End Function
@@ -779,8 +782,8 @@ Public Class CExportImport_3
 
 				Case eState.Step2
 					If rbActionExport.Checked = True Then
-						' DoExport returns True whenever ExportData returns. An exception from it
-						' ends in the catch below.
+						' DoExport returns False when ExportData throws, for example on a file
+						' write error.
 						If DoExport(m_FileName) = False Then
 							AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_ExportError"), Translator.GetEntry("ExpImp_Header"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
 						End If
@@ -829,18 +832,19 @@ Public Class CExportImport_3
 	End Sub
 
 	Private Sub txtEnterPassword_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtEnterPassword.TextChanged
-		' The check runs only at exactly 6 characters, the box's MaxLength, so shorter input does
-		' nothing. After a wrong code the text stays, and deleting and retyping a character
-		' repeats the check.
+		' The codes are the appSettings ServicePassword and MasterPassword of the frame
+		' application's configuration file. The check runs only at exactly 6 characters, the box's
+		' MaxLength, so shorter input does nothing. After a wrong code the text stays, and deleting
+		' and retyping a character repeats the check.
 		If txtEnterPassword.Text.Length = 6 Then
-			If txtEnterPassword.Text = "121314" Then               'service password
+			If txtEnterPassword.Text = ConfigurationManager.AppSettings("ServicePassword") Then               'service password
 				m_ServicePasswordEntered = True
 				AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_PasswordAccepted"), Translator.GetEntry("ExpImp_Header"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 				' Clearing the box raises TextChanged again, but with length 0 that call does
 				' nothing.
 				txtEnterPassword.Text = ""
 				UpdateGUI()
-			ElseIf txtEnterPassword.Text = "434241" Then           'master password
+			ElseIf txtEnterPassword.Text = ConfigurationManager.AppSettings("MasterPassword") Then           'master password
 				m_ServicePasswordEntered = True
 				m_MasterPasswordEntered = True
 				AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_PasswordAccepted"), Translator.GetEntry("ExpImp_Header"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)

@@ -165,9 +165,9 @@ Class CMyFunctionArguments
                 l_strString = l_strString.Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                 l_dblSeparatorString = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
                 ' Everything from the first separator character onward is dropped, which truncates
-                ' toward zero. "7,9" gives 7 and "-2.5" gives -2. An integer part outside the
-                ' Integer range makes Integer.Parse throw OverflowException.
-                l_intResult = Integer.Parse(l_strString.Split(l_dblSeparatorString.Chars(0))(0))
+                ' toward zero. "7,9" gives 7, "-2.5" gives -2 and ".5" gives 0. An integer part
+                ' outside the Integer range makes CInt throw OverflowException.
+                l_intResult = CInt(Val(l_strString.Split(l_dblSeparatorString.Chars(0))(0)))
       End If
       Return l_intResult
     End Get

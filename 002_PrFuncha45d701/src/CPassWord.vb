@@ -3,14 +3,12 @@ Imports IKS.DTM.PrivateFunctions
 ''' <summary>
 ''' The password screen: the method page with a box for the access code. On Finish the service code
 ''' sets the access level (argument 0) to 2 and the master code to 3; any other code gives the
-''' "password incorrect" message and nothing goes to the frame.
+''' "password incorrect" message and nothing goes to the frame. Both codes are the appSettings
+''' ServicePassword and MasterPassword of the frame application's configuration file.
 ''' </summary>
 <CLSCompliant(False)> _
 Public Class CPassWord
     Inherits CMethodPage
-
-    Private Const SERVICE_PASSWORD As String = "121314"
-    Private Const MASTER_PASSWORD As String = "434241"
 
     Friend ReadOnly txtAccessCode As New TextBox
     Private ReadOnly lblAccessCode As New Label
@@ -26,15 +24,14 @@ Public Class CPassWord
     End Sub
 
     Protected Overrides Function FinishAccepted() As Boolean
-        Select Case txtAccessCode.Text
-            Case SERVICE_PASSWORD
-                PageArguments(0).IntValue = 2
-            Case MASTER_PASSWORD
-                PageArguments(0).IntValue = 3
-            Case Else
-                AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_PasswordIncorrect"), Translator.GetEntry("Ctrl_Passwords"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
-                Return False
-        End Select
+        If String.Equals(txtAccessCode.Text, ConfigurationManager.AppSettings("ServicePassword")) Then
+            PageArguments(0).IntValue = 2
+        ElseIf String.Equals(txtAccessCode.Text, ConfigurationManager.AppSettings("MasterPassword")) Then
+            PageArguments(0).IntValue = 3
+        Else
+            AppEnvironment.ShowMessage(Translator.GetEntry("ExpImp_PasswordIncorrect"), Translator.GetEntry("Ctrl_Passwords"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+            Return False
+        End If
         txtAccessCode.Text = ""
         Return True
     End Function

@@ -280,7 +280,8 @@ Friend Class CRecordsDataBlock
             ' data.
             ReDim Preserve a_Bytes(BLOCK_HEADER_LENGTH + a_Sng - 1)
             fs.Position = a_OffInFile + BLOCK_HEADER_LENGTH
-            fs.Read(a_Bytes, BLOCK_HEADER_LENGTH, a_Sng)
+            ' A file that ends before the announced data leaves the block invalid.
+            If fs.Read(a_Bytes, BLOCK_HEADER_LENGTH, a_Sng) < a_Sng Then a_Bytes = Nothing
             Me.CreateBlock(a_Bytes, 0)
 
         Catch ex As Exception
@@ -468,7 +469,6 @@ Friend Class CRecordsDataBlock
 
 
                 Me.CreateBlock(a_arr, 0)
-                m_BlockInvalid = False
             Else
                 ' An empty spectrum block is built from the string in the first argument, through
                 ' the string overload.
@@ -895,11 +895,11 @@ Friend Class CRecordsDataBlock
             ' At least the 16 header bytes must be present. The header fields are read
             ' little-endian on the usual Windows platform, as BitConverter does there.
             If a_Off + 16 <= a_arr.Length Then
-                m_BlockHeader.BlockIdentification = BitConverter.ToInt16(a_arr, 0)
-                m_BlockHeader.TimeStamp_ms = BitConverter.ToInt32(a_arr, 2)
-                m_BlockHeader.TimeStamp_days = BitConverter.ToInt32(a_arr, 6)
-                m_BlockHeader.DataLength = BitConverter.ToInt16(a_arr, 10)
-                m_BlockHeader.Unused = BitConverter.ToInt32(a_arr, 12)
+                m_BlockHeader.BlockIdentification = BitConverter.ToInt16(a_arr, a_Off)
+                m_BlockHeader.TimeStamp_ms = BitConverter.ToInt32(a_arr, a_Off + 2)
+                m_BlockHeader.TimeStamp_days = BitConverter.ToInt32(a_arr, a_Off + 6)
+                m_BlockHeader.DataLength = BitConverter.ToInt16(a_arr, a_Off + 10)
+                m_BlockHeader.Unused = BitConverter.ToInt32(a_arr, a_Off + 12)
             Else
                 m_BlockInvalid = True
                 Exit Sub
@@ -932,7 +932,7 @@ Friend Class CRecordsDataBlock
                         Exit Sub
                     End If
 
-                    a_int = BitConverter.ToInt16(a_arr, 16)
+                    a_int = BitConverter.ToInt16(a_arr, a_Off + 16)
                     If a_int > 30 Or a_int < 0 Then
                         m_BlockInvalid = True
                         Exit Sub
@@ -951,7 +951,7 @@ Friend Class CRecordsDataBlock
                     End If
                 Case 8
                     '8 = Block Dati 
-                    a_int = BitConverter.ToInt16(a_arr, 16)
+                    a_int = BitConverter.ToInt16(a_arr, a_Off + 16)
                     ' A data block must start with an Int16 that repeats its own data length. A
                     ' block whose data does not begin this way is rejected.
                     If a_int <> m_BlockHeader.DataLength Then
@@ -1068,9 +1068,8 @@ Friend Class CRecordsDataBlock
             End If
 
             For a_lng = 0 To a_strLen - 1
-                ' AscW above 255 makes CByte throw. The exception is caught below, so nothing from
-                ' this string reaches a_Out and the field keeps its previous bytes.
-                a_bytes(a_lng) = CByte(AscW(a_str.Chars(a_lng)))
+                ' A character above 255 has no byte and is written as "?".
+                a_bytes(a_lng) = CByte(If(AscW(a_str.Chars(a_lng)) > 255, AscW("?"c), AscW(a_str.Chars(a_lng))))
             Next
 
             For a_lng = a_strLen To a_Len - 1

@@ -206,7 +206,7 @@ Namespace Functions
                     If (a_args(0).IntValue >= 2) Then
                         Return "1..10" '"Off,FQ,OP%,TS,OF,SN,FP,OP,SG,VL"
                     Else
-                        Return "1..2,5..7" '"Off,FQ,OF,SN,FP,OP,SG,VL"
+                        Return "1..2,5..10" '"Off,FQ,OF,SN,FP,OP,SG,VL"
                     End If
                 End If
             Catch ex As Exception
@@ -230,7 +230,7 @@ Namespace Functions
                 'a_args
                 '0: Control Name always char+number like: e12 or r4
                 '1: Variation_Modes.Count
-                If CInt(a_args(0).Name.Remove(0, 2)) < a_args(1).IntValue Then
+                If CInt(a_args(0).Name.Remove(0, 1)) < a_args(1).IntValue Then
                     Return True
                 Else
                     Return False
