@@ -53,41 +53,31 @@ Class CMyFunctionArguments
 
   Public ReadOnly Property Comment() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.Comment
     Get
-      Dim l_strResult As String
-      l_strResult = m_Comment
-      Return l_strResult
+      Return m_Comment
     End Get
   End Property
 
   Public ReadOnly Property CommunicationItem() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.CommunicationItem
     Get
-      Dim l_strResult As String
-      l_strResult = m_CommunicationItem
-      Return l_strResult
+      Return m_CommunicationItem
     End Get
   End Property
 
   Public ReadOnly Property DataSource() As IKS.DTM.PrivateFunctions.TDataSource Implements IKS.DTM.PrivateFunctions.IFunctionArgument.DataSource
     Get
-      Dim l_ResNative As IKS.DTM.PrivateFunctions.TDataSource
-      l_ResNative = m_DataSource
-      Return l_ResNative
+      Return m_DataSource
     End Get
   End Property
 
   Public ReadOnly Property DefaultValue() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.DefaultValue
     Get
-      Dim l_strResult As String
-      l_strResult = m_DefaultValue
-      Return l_strResult
+      Return m_DefaultValue
     End Get
   End Property
 
   Public Property DirectoryFlags() As IKS.DTM.PrivateFunctions.TDirectoryFlags Implements IKS.DTM.PrivateFunctions.IFunctionArgument.DirectoryFlags
     Get
-      Dim l_ResNative As IKS.DTM.PrivateFunctions.TDirectoryFlags
-      l_ResNative = m_DirectoryFlags
-      Return l_ResNative
+      Return m_DirectoryFlags
     End Get
     Set(ByVal Value As IKS.DTM.PrivateFunctions.TDirectoryFlags)
       m_DirectoryFlags = Value
@@ -117,9 +107,7 @@ Class CMyFunctionArguments
 
   Public Property ErrorMessage() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.ErrorMessage
     Get
-      Dim l_strResult As String
-      l_strResult = m_ErrorMessage
-      Return l_strResult
+      Return m_ErrorMessage
     End Get
     Set(ByVal Value As String)
       m_ErrorMessage = Value
@@ -127,16 +115,12 @@ Class CMyFunctionArguments
   End Property
 
   Public Function GetObjectFromToken(ByVal a_strToken As String) As Object
-    Dim l_objNative As Object
-    l_objNative = Nothing
-    Return l_objNative
+    Return Nothing
   End Function
 
   Public Property IconIndex() As Integer Implements IKS.DTM.PrivateFunctions.IFunctionArgument.IconIndex
     Get
-      Dim l_ResNative As Integer
-      l_ResNative = m_IconIndex
-      Return l_ResNative
+      Return m_IconIndex
     End Get
     Set(ByVal Value As Integer)
       m_IconIndex = Value
@@ -145,9 +129,7 @@ Class CMyFunctionArguments
 
   Public ReadOnly Property ID() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.ID
     Get
-      Dim l_strResult As String
-      l_strResult = m_ID
-      Return l_strResult
+      Return m_ID
     End Get
   End Property
 
@@ -178,17 +160,13 @@ Class CMyFunctionArguments
 
   Public ReadOnly Property Name() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.Name
     Get
-      Dim l_strResult As String
-      l_strResult = m_Name
-      Return l_strResult
+      Return m_Name
     End Get
   End Property
 
   Public Property ParameterFlags() As IKS.DTM.PrivateFunctions.TParameterFlags Implements IKS.DTM.PrivateFunctions.IFunctionArgument.ParameterFlags
     Get
-      Dim l_ResNative As IKS.DTM.PrivateFunctions.TParameterFlags
-      l_ResNative = m_ParameterFlags
-      Return l_ResNative
+      Return m_ParameterFlags
     End Get
     Set(ByVal Value As IKS.DTM.PrivateFunctions.TParameterFlags)
       m_ParameterFlags = Value
@@ -197,17 +175,13 @@ Class CMyFunctionArguments
 
   Public ReadOnly Property Range() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.Range
     Get
-      Dim l_strResult As String
-      l_strResult = m_Range
-      Return l_strResult
+      Return m_Range
     End Get
   End Property
 
   Public Property SeparatorFlags() As IKS.DTM.PrivateFunctions.TSeparatorFlags Implements IKS.DTM.PrivateFunctions.IFunctionArgument.SeparatorFlags
     Get
-      Dim l_ResNative As IKS.DTM.PrivateFunctions.TSeparatorFlags
-      l_ResNative = m_SeparatorFlags
-      Return l_ResNative
+      Return m_SeparatorFlags
     End Get
     Set(ByVal Value As IKS.DTM.PrivateFunctions.TSeparatorFlags)
       m_SeparatorFlags = Value
@@ -216,17 +190,13 @@ Class CMyFunctionArguments
 
   Public ReadOnly Property ShortName() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.ShortName
     Get
-      Dim l_strResult As String
-      l_strResult = m_ShortName
-      Return l_strResult
+      Return m_ShortName
     End Get
   End Property
 
   Public Property TreeItemFlags() As IKS.DTM.PrivateFunctions.TTreeItemFlags Implements IKS.DTM.PrivateFunctions.IFunctionArgument.TreeItemFlags
     Get
-      Dim l_ResNative As IKS.DTM.PrivateFunctions.TTreeItemFlags
-      l_ResNative = m_TreeItemFlags
-      Return l_ResNative
+      Return m_TreeItemFlags
     End Get
     Set(ByVal Value As IKS.DTM.PrivateFunctions.TTreeItemFlags)
       m_TreeItemFlags = Value
@@ -235,17 +205,13 @@ Class CMyFunctionArguments
 
   Public ReadOnly Property Unit() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.Unit
     Get
-      Dim l_strResult As String
-      l_strResult = m_Unit
-      Return l_strResult
+      Return m_Unit
     End Get
   End Property
 
   Public Property Value() As String Implements IKS.DTM.PrivateFunctions.IFunctionArgument.Value
     Get
-      Dim l_strResult As String
-      l_strResult = m_Value
-      Return l_strResult
+      Return m_Value
     End Get
     Set(ByVal Value As String)
       m_Value = Value
