@@ -160,8 +160,6 @@ Friend Class CRecordsDataBlock
     Private Const MAXI_POINT_NUMBER_IN_CONVERSION_TABLE As Integer = 30
     '------------
 
-    Private m_RC As New CRawConv
-
     ''' <summary>
     ''' A new instance stays invalid until one of the Init overloads builds a block that passes the
     ''' CreateBlock checks.
@@ -181,8 +179,7 @@ Friend Class CRecordsDataBlock
     ''' </summary>
     Friend Property OffsetInFile() As Integer
         Get
-            Dim a_Offset As Integer = m_StartOffsetInFile
-            Return a_Offset
+            Return m_StartOffsetInFile
         End Get
         Set(ByVal value As Integer)
             m_StartOffsetInFile = value
@@ -191,22 +188,21 @@ Friend Class CRecordsDataBlock
 
     Friend ReadOnly Property IsBlockInvalid() As Boolean
         Get
-            Dim a_Invalid As Boolean = m_BlockInvalid
-            Return a_Invalid
+            Return m_BlockInvalid
         End Get
     End Property
 
     Friend ReadOnly Property BlockLength() As Integer
         Get
-            Dim a_BlockLwngth As Integer
+            Dim a_BlockLength As Integer
             If Not m_BlockInvalid Then
                 ' The data portion length equals the header DataLength, so this gives the full
                 ' block size on disk. Invalid blocks give 0.
-                a_BlockLwngth = BLOCK_HEADER_LENGTH + m_DataPortion.Length
+                a_BlockLength = BLOCK_HEADER_LENGTH + m_DataPortion.Length
             Else
-                a_BlockLwngth = 0
+                a_BlockLength = 0
             End If
-            Return a_BlockLwngth
+            Return a_BlockLength
         End Get
     End Property
 
@@ -226,9 +222,7 @@ Friend Class CRecordsDataBlock
 
     Friend Property TimeStamp() As Date
         Get
-            Dim a_Date As Date
-            a_Date = Me.GetTimeStamp_Date(m_BlockHeader.TimeStamp_days, m_BlockHeader.TimeStamp_ms)
-            Return a_Date
+            Return Me.GetTimeStamp_Date(m_BlockHeader.TimeStamp_days, m_BlockHeader.TimeStamp_ms)
         End Get
         Set(ByVal value As Date)
             ' Only the header fields change. GetBlockData writes them out, while the data portion
@@ -269,17 +263,16 @@ Friend Class CRecordsDataBlock
         Try
             Dim a_Bytes(BLOCK_HEADER_LENGTH - 1) As Byte
             Dim a_Sng As Int16
-            Dim a_OffInFile As Integer = a_Off
 
             ' The block header starts at a_Off. The data is read right after the 16 header bytes.
-            fs.Position = a_OffInFile
+            fs.Position = a_Off
             fs.Read(a_Bytes, 0, BLOCK_HEADER_LENGTH)
             ' DataLength at header offset 10 decides how many more bytes are read.
             a_Sng = BitConverter.ToInt16(a_Bytes, eHeader_BLOCK.DataLength)
             ' Preserve keeps the header bytes already read while the buffer grows to header plus
             ' data.
             ReDim Preserve a_Bytes(BLOCK_HEADER_LENGTH + a_Sng - 1)
-            fs.Position = a_OffInFile + BLOCK_HEADER_LENGTH
+            fs.Position = a_Off + BLOCK_HEADER_LENGTH
             ' A file that ends before the announced data leaves the block invalid.
             If fs.Read(a_Bytes, BLOCK_HEADER_LENGTH, a_Sng) < a_Sng Then a_Bytes = Nothing
             Me.CreateBlock(a_Bytes, 0)
@@ -377,9 +370,9 @@ Friend Class CRecordsDataBlock
                 Select Case a_BlockType
                     Case eBlockID.ConfigurationData
                         Me.SetDataToArray(a_arr, eHeader_BLOCK.DataLength, CType(CONFIG_BLOCK_LENGTH, Int16))
-                        ' 173 = 16 header bytes + 157 configuration bytes. The offsets written
-                        ' below are absolute within the whole block, so the Tag starts at 16.
-                        ReDim Preserve a_arr(173 - 1)
+                        ' The offsets written below are absolute within the whole block, so the
+                        ' Tag starts at 16.
+                        ReDim Preserve a_arr(BLOCK_HEADER_LENGTH + CONFIG_BLOCK_LENGTH - 1)
 
                         ' The Tag takes 10 bytes, truncated or space-padded by SetDataToArray.
                         Me.SetDataToArray(a_arr, BLOCK_HEADER_LENGTH, a_args(a_off + eCfgData.Tag).Value, 10)
@@ -459,11 +452,10 @@ Friend Class CRecordsDataBlock
                         Me.SetDataToArray(a_arr, 19, CType(a_args(a_off + eConversionData.VolumeUnit).IntValue, Byte))
                         For a_lng = 0 To a_Points - 1
                             Me.SetDataToArray(a_arr, 20 + (8 * a_lng), CType(a_args(a_off + eConversionData.LevelValues + a_lng).DoubleValue, Single))
-                            ' The volume index simplifies to VolumeValues + a_lng, so level i
-                            ' comes from argument 3 + i and volume i from argument 33 + i. Each
-                            ' pair is written interleaved: level at 20 + 8*i and volume at 24 +
-                            ' 8*i.
-                            Me.SetDataToArray(a_arr, 24 + (8 * a_lng), CType(a_args(a_off + eConversionData.LevelValues + eConversionData.VolumeValues - eConversionData.LevelValues + a_lng).DoubleValue, Single))
+                            ' Level i comes from argument 3 + i and volume i from argument 33 + i.
+                            ' Each pair is written interleaved: level at 20 + 8*i and volume at
+                            ' 24 + 8*i.
+                            Me.SetDataToArray(a_arr, 24 + (8 * a_lng), CType(a_args(a_off + eConversionData.VolumeValues + a_lng).DoubleValue, Single))
                         Next
                 End Select
 
@@ -514,7 +506,7 @@ Friend Class CRecordsDataBlock
 
     Friend Function GetBlockData(ByRef a_cfg As CDeviceTrendStructures.SConfiguration) As Boolean
 
-        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = 0 Then
+        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = eBlockID.ConfigurationData Then
 
             ' A data length of 157 is the current configuration layout. The reader offsets are
             ' relative to the data portion, so each is 16 less than the offset the writer uses.
@@ -634,7 +626,7 @@ Friend Class CRecordsDataBlock
 
     Friend Function GetBlockData(ByRef a_con As CDeviceTrendStructures.SConversion) As Boolean
 
-        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = 1 Then
+        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = eBlockID.ConversionData Then
 
 
             If m_DataPortion.Length < 4 Then
@@ -645,8 +637,7 @@ Friend Class CRecordsDataBlock
             Me.GetDataFromArr(a_con.LengthUnit, m_DataPortion, 2)
             Me.GetDataFromArr(a_con.VolumeUnit, m_DataPortion, 3)
 
-            ' PointsNum is an Int16 and is widened to Integer through its string form.
-            Dim a_Int As Integer = Integer.Parse(a_con.PointsNum.ToString)
+            Dim a_Int As Integer = a_con.PointsNum
             Dim a_lng As Integer
 
             ' An empty table is valid. Level and Volume are left as the caller passed them.
@@ -692,7 +683,7 @@ Friend Class CRecordsDataBlock
 
         ' The numeric fields start at data offset 8, after the length word and the curve offset.
         ' The data portion must hold at least 8 + 181 = 189 bytes.
-        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = 8 AndAlso m_DataPortion.Length >= a_arr.Length + 8 Then
+        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = eBlockID.AnalisisData AndAlso m_DataPortion.Length >= a_arr.Length + 8 Then
 
             Array.Copy(m_DataPortion, 8, a_arr, 0, a_arr.Length)
 
@@ -810,10 +801,10 @@ Friend Class CRecordsDataBlock
         Dim a_shift As Int32
 
         Try
-            If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = 8 Then
+            If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = eBlockID.AnalisisData Then
                 ' The UInt16 at data offset 4 is where the two signal curves start inside the data
-                ' portion. The value is parsed through its string form into an Integer.
-                a_off = Int32.Parse(BitConverter.ToUInt16(m_DataPortion, 4).ToString)
+                ' portion.
+                a_off = BitConverter.ToUInt16(m_DataPortion, 4)
                 ' 0xFFFF in the curve offset means the block carries no signal curves, and the
                 ' caller gets False.
                 If a_off = UInt16.MaxValue Then Return False
@@ -822,9 +813,9 @@ Friend Class CRecordsDataBlock
                 ' offset. Example: with a curve offset of 200, the oscilloscope is at 200..699,
                 ' the snapshot is at 700..899, and the data portion must be at least 900 bytes
                 ' long.
-                If m_DataPortion.Length < a_off + 200 + 500 Then Return False
-                ReDim a_ad.sigOscilloscope(500)
-                ReDim a_ad.sigSnapshot(200)
+                If m_DataPortion.Length < a_off + SIZE_SNAPSHOT + SIZE_OSCILLOSCOPE Then Return False
+                ReDim a_ad.sigOscilloscope(SIZE_OSCILLOSCOPE)
+                ReDim a_ad.sigSnapshot(SIZE_SNAPSHOT)
 
                 ' The arrays have 501 and 201 elements, but only Length - 1 bytes (500 and 200)
                 ' are copied, so the last element of each stays zero.
@@ -848,7 +839,7 @@ Friend Class CRecordsDataBlock
 #End Region
 
     Friend Function GetBlockData(ByRef a_comment As T_COMMENT_DATA) As Boolean
-        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = 16 Then
+        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = eBlockID.CommentData Then
             ' Text runs to the first zero byte or to the end of the data portion. An empty data
             ' portion gives "".
             If m_DataPortion.Length > 0 Then
@@ -863,7 +854,7 @@ Friend Class CRecordsDataBlock
     End Function
 
     Friend Function GetBlockData(ByRef a_lnk As T_LINK_DATA) As Boolean
-        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = 256 Then
+        If Not m_BlockInvalid AndAlso m_BlockHeader.BlockIdentification = eBlockID.LinkData Then
             ' Same rules as the comment block: read up to a zero byte or the data end, with ""
             ' when there is no data.
             If m_DataPortion.Length > 0 Then
@@ -894,12 +885,12 @@ Friend Class CRecordsDataBlock
 
             ' At least the 16 header bytes must be present. The header fields are read
             ' little-endian on the usual Windows platform, as BitConverter does there.
-            If a_Off + 16 <= a_arr.Length Then
+            If a_Off + BLOCK_HEADER_LENGTH <= a_arr.Length Then
                 m_BlockHeader.BlockIdentification = BitConverter.ToInt16(a_arr, a_Off)
-                m_BlockHeader.TimeStamp_ms = BitConverter.ToInt32(a_arr, a_Off + 2)
-                m_BlockHeader.TimeStamp_days = BitConverter.ToInt32(a_arr, a_Off + 6)
-                m_BlockHeader.DataLength = BitConverter.ToInt16(a_arr, a_Off + 10)
-                m_BlockHeader.Unused = BitConverter.ToInt32(a_arr, a_Off + 12)
+                m_BlockHeader.TimeStamp_ms = BitConverter.ToInt32(a_arr, a_Off + eHeader_BLOCK.TimeStamp_ms)
+                m_BlockHeader.TimeStamp_days = BitConverter.ToInt32(a_arr, a_Off + eHeader_BLOCK.TimeStamp_Date)
+                m_BlockHeader.DataLength = BitConverter.ToInt16(a_arr, a_Off + eHeader_BLOCK.DataLength)
+                m_BlockHeader.Unused = BitConverter.ToInt32(a_arr, a_Off + eHeader_BLOCK.Unused)
             Else
                 m_BlockInvalid = True
                 Exit Sub
@@ -907,7 +898,7 @@ Friend Class CRecordsDataBlock
 
             ' The header must announce no more data bytes than the array holds after the 16 header
             ' bytes.
-            If a_Off + 16 + m_BlockHeader.DataLength > a_arr.Length Then
+            If a_Off + BLOCK_HEADER_LENGTH + m_BlockHeader.DataLength > a_arr.Length Then
                 m_BlockInvalid = True
                 Exit Sub
             End If
@@ -915,25 +906,22 @@ Friend Class CRecordsDataBlock
             ' Links (256) and comments (16) have no content check. An unknown ID marks the block
             ' invalid.
             Select Case m_BlockHeader.BlockIdentification
-                Case 256
-                    '256 = Block link
-                Case 0
-                    '0 = Block Configuration 
-                    If m_BlockHeader.DataLength <> 157 And m_BlockHeader.DataLength <> 100 Then
+                Case eBlockID.LinkData
+                Case eBlockID.ConfigurationData
+                    If m_BlockHeader.DataLength <> CONFIG_BLOCK_LENGTH And m_BlockHeader.DataLength <> CONFIG_BLOCK_LENGTH_V_1_00 Then
                         m_BlockInvalid = True
                         Exit Sub
                     End If
                 ' The table count at data offset 0 must be 0..30, and the length must be 4 + 8 *
                 ' count. Example: 30 points give 244.
-                Case 1
-                    '1 = Block CONVERSIONE
+                Case eBlockID.ConversionData
                     If m_BlockHeader.DataLength < 4 Then
                         m_BlockInvalid = True
                         Exit Sub
                     End If
 
-                    a_int = BitConverter.ToInt16(a_arr, a_Off + 16)
-                    If a_int > 30 Or a_int < 0 Then
+                    a_int = BitConverter.ToInt16(a_arr, a_Off + BLOCK_HEADER_LENGTH)
+                    If a_int > MAXI_POINT_NUMBER_IN_CONVERSION_TABLE Or a_int < 0 Then
                         m_BlockInvalid = True
                         Exit Sub
                     End If
@@ -943,15 +931,13 @@ Friend Class CRecordsDataBlock
                     End If
                 ' An empty spectrum block needs at least 20 data bytes. This is the size Init
                 ' writes when it gets an empty string.
-                Case 2
-                    '2 = Block Empty Spectrum
+                Case eBlockID.EmptySpectrumData
                     If m_BlockHeader.DataLength < 20 Then
                         m_BlockInvalid = True
                         Exit Sub
                     End If
-                Case 8
-                    '8 = Block Dati 
-                    a_int = BitConverter.ToInt16(a_arr, a_Off + 16)
+                Case eBlockID.AnalisisData
+                    a_int = BitConverter.ToInt16(a_arr, a_Off + BLOCK_HEADER_LENGTH)
                     ' A data block must start with an Int16 that repeats its own data length. A
                     ' block whose data does not begin this way is rejected.
                     If a_int <> m_BlockHeader.DataLength Then
@@ -959,8 +945,7 @@ Friend Class CRecordsDataBlock
                         Exit Sub
                     End If
 
-                Case 16
-                    '16 (0x0010) = Block commenti 
+                Case eBlockID.CommentData
 
                 Case Else
                     m_BlockInvalid = True
@@ -969,7 +954,7 @@ Friend Class CRecordsDataBlock
             ' After CreateBlock succeeds, the data portion length always equals the header
             ' DataLength. GetBlockData and BlockLength rely on this.
             ReDim m_DataPortion(m_BlockHeader.DataLength - 1)
-            Array.Copy(a_arr, a_Off + 16, m_DataPortion, 0, m_BlockHeader.DataLength)
+            Array.Copy(a_arr, a_Off + BLOCK_HEADER_LENGTH, m_DataPortion, 0, m_BlockHeader.DataLength)
 
         Catch ex As Exception
             m_BlockInvalid = True
@@ -986,7 +971,7 @@ Friend Class CRecordsDataBlock
             ' Chr, which uses the current ANSI code page for values above 127.
             For a_lng = 0 To a_len - 1
                 If a_Arr(a_Offset + a_lng) = 0 Then Exit For
-                a_str = a_str + Chr(CType(a_Arr(a_Offset + a_lng), Int32))
+                a_str = a_str + Chr(a_Arr(a_Offset + a_lng))
             Next
         Catch ex As Exception
         End Try
@@ -1107,9 +1092,9 @@ Friend Class CRecordsDataBlock
 
         ' Day 1 is 01.01.0001, so one day less is added to that base, and then the milliseconds
         ' since midnight.
-        a_date = CDate("01.01.0001").AddDays(m_BlockHeader.TimeStamp_days - 1)
+        a_date = CDate("01.01.0001").AddDays(days - 1)
 
-        a_date = a_date.AddMilliseconds(m_BlockHeader.TimeStamp_ms)
+        a_date = a_date.AddMilliseconds(ms)
 
         Return a_date
     End Function
