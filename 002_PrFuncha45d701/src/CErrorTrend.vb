@@ -180,18 +180,15 @@ Public Class CErrorTrend
             For l_Index = 0 To m_TrendContainer.Count - 1
 
 
-                ' Each status field is read through its text form with Integer.Parse. A field
-                ' whose text is not a plain integer throws FormatException, and the readings after
-                ' it stay unfilled.
                 l_Structures = m_TrendContainer.GetNumericalData(l_Index)
                 ' The reading and its timestamp are fetched with the same index, which keeps the
                 ' two arrays aligned.
                 m_ErrorTrends.TimeStamps(l_Index) = m_TrendContainer.GetTimeStamp(l_Index)
 
                 ' Hardware error
-                If Integer.Parse(l_Structures.HardwareStatus.ToString()) <> 0 Or _
-                    Integer.Parse(l_Structures.VoltageStatus.ToString()) <> 0 Or _
-                    Integer.Parse(l_Structures.PulsesStatus.ToString()) <> 0 Then
+                If l_Structures.HardwareStatus <> 0 Or _
+                    l_Structures.VoltageStatus <> 0 Or _
+                    l_Structures.PulsesStatus <> 0 Then
 
                     ' Flag 0 sums up three whole fields: any nonzero bit counts, including bits
                     ' that have no flag of their own. Example: HardwareStatus &H41 sets flags 0,
@@ -202,7 +199,7 @@ Public Class CErrorTrend
                     m_ErrorTrends.ErrorTrends(0).Values(l_Index) = False
                 End If
                 ' Level lost warning
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H8) = &H8 Then
                     ' The level-lost warning comes from AdditionnalMeasureStatus, while the
                     ' level-lost error at flag 5 comes from PulsesStatus, so the two can differ
                     ' for the same reading.
@@ -211,14 +208,14 @@ Public Class CErrorTrend
                     m_ErrorTrends.ErrorTrends(1).Values(l_Index) = False
                 End If
                 ' Overfill warning
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(2).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(2).Values(l_Index) = False
                 End If
                 ' TBF Mode
-                If Integer.Parse(l_Structures.ProbeEndPulseFunctioningStatus.ToString()) = 1 And _
-                    Integer.Parse(l_Structures.LevelPulseFunctioningStatus.ToString()) = 0 Then
+                If l_Structures.ProbeEndPulseFunctioningStatus = 1 And _
+                    l_Structures.LevelPulseFunctioningStatus = 0 Then
 
                     ' This compares whole values, not bits. It is True only when the probe-end
                     ' status is exactly 1 and the level status is exactly 0; for example, 1 and 2
@@ -228,165 +225,165 @@ Public Class CErrorTrend
                     m_ErrorTrends.ErrorTrends(3).Values(l_Index) = False
                 End If
                 ' Reference Pulse error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.PulsesStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(4).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(4).Values(l_Index) = False
                 End If
                 ' Level Lost error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H2) = &H2 Then
+                If (l_Structures.PulsesStatus And &H2) = &H2 Then
                     m_ErrorTrends.ErrorTrends(5).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(5).Values(l_Index) = False
                 End If
                 ' Measurement Old
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.VoltageStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(6).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(6).Values(l_Index) = False
                 End If
                 ' Tank Overfilled error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.PulsesStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(7).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(7).Values(l_Index) = False
                 End If
                 ' Tank Empty Error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.PulsesStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(8).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(8).Values(l_Index) = False
                 End If
                 ' Converter Voltage Error
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.VoltageStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(9).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(9).Values(l_Index) = False
                 End If
                 ' Sensor Voltage Error
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H2) = &H2 Then
+                If (l_Structures.VoltageStatus And &H2) = &H2 Then
                     m_ErrorTrends.ErrorTrends(10).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(10).Values(l_Index) = False
                 End If
                 ' Current Output Drift
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.HardwareStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(11).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(11).Values(l_Index) = False
                 End If
                 ' Oscillator Frequency Failure
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H80) = &H80 Then
+                If (l_Structures.HardwareStatus And &H80) = &H80 Then
                     m_ErrorTrends.ErrorTrends(12).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(12).Values(l_Index) = False
                 End If
                 ' Converter EEPROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.HardwareStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(13).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(13).Values(l_Index) = False
                 End If
                 ' Converter RAM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H2) = &H2 Then
+                If (l_Structures.HardwareStatus And &H2) = &H2 Then
                     m_ErrorTrends.ErrorTrends(14).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(14).Values(l_Index) = False
                 End If
                 ' Converter ROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.HardwareStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(15).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(15).Values(l_Index) = False
                 End If
                 ' Sensor EEPROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.HardwareStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(16).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(16).Values(l_Index) = False
                 End If
                 ' Sensor RAM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.HardwareStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(17).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(17).Values(l_Index) = False
                 End If
                 ' Sensor ROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H20) = &H20 Then
+                If (l_Structures.HardwareStatus And &H20) = &H20 Then
                     m_ErrorTrends.ErrorTrends(18).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(18).Values(l_Index) = False
                 End If
                 ' Temperature Out of range
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.VoltageStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(19).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(19).Values(l_Index) = False
                 End If
                 ' Sensor Processing Failure
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.VoltageStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(20).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(20).Values(l_Index) = False
                 End If
 
                 ' Flange Lost
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.LevelMeasureStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(21).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(21).Values(l_Index) = False
                 End If
                 ' Reference Position Outside Range
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.LevelMeasureStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(22).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(22).Values(l_Index) = False
                 End If
                 ' Audio Signal Offset Outside Range
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H20) = &H20 Then
+                If (l_Structures.LevelMeasureStatus And &H20) = &H20 Then
                     m_ErrorTrends.ErrorTrends(23).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(23).Values(l_Index) = False
                 End If
                 ' Temp below -35°C 
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.LevelMeasureStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(24).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(24).Values(l_Index) = False
                 End If
                 ' Temp Above +75°C
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H80) = &H80 Then
+                If (l_Structures.LevelMeasureStatus And &H80) = &H80 Then
                     m_ErrorTrends.ErrorTrends(25).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(25).Values(l_Index) = False
                 End If
                 ' Temperature Out Of Range
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(26).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(26).Values(l_Index) = False
                 End If
                 ' Local operation
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H20) = &H20 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H20) = &H20 Then
                     m_ErrorTrends.ErrorTrends(27).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(27).Values(l_Index) = False
                 End If
                 ' Tank Empty warning
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(28).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(28).Values(l_Index) = False
                 End If
 
                 ' Snapshot Invalid
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.LevelMeasureStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(29).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(29).Values(l_Index) = False
                 End If
                 ' Auto probe length calib not valid
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.LevelMeasureStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(30).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(30).Values(l_Index) = False
@@ -433,15 +430,13 @@ Public Class CErrorTrend
             For l_Index = l_OldSize To m_TrendContainer.Count - 1
 
 
-                ' Same rule as the first loop: the text of each status field must parse as an
-                ' integer, or the loop stops with an exception.
                 l_Structures = m_TrendContainer.GetNumericalData(l_Index)
                 m_ErrorTrends.TimeStamps(l_Index) = m_TrendContainer.GetTimeStamp(l_Index)
 
                 ' Hardware error
-                If Integer.Parse(l_Structures.HardwareStatus.ToString()) <> 0 Or _
-                    Integer.Parse(l_Structures.VoltageStatus.ToString()) <> 0 Or _
-                    Integer.Parse(l_Structures.PulsesStatus.ToString()) <> 0 Then
+                If l_Structures.HardwareStatus <> 0 Or _
+                    l_Structures.VoltageStatus <> 0 Or _
+                    l_Structures.PulsesStatus <> 0 Then
 
                     ' Same mapping as flag 0 in CreateErrorTrendStructure: any nonzero
                     ' HardwareStatus, VoltageStatus or PulsesStatus.
@@ -450,185 +445,185 @@ Public Class CErrorTrend
                     m_ErrorTrends.ErrorTrends(0).Values(l_Index) = False
                 End If
                 ' Level lost warning
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(1).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(1).Values(l_Index) = False
                 End If
                 ' Overfill warning
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(2).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(2).Values(l_Index) = False
                 End If
                 ' TBF Mode
-                If Integer.Parse(l_Structures.ProbeEndPulseFunctioningStatus.ToString()) = 1 And _
-                    Integer.Parse(l_Structures.LevelPulseFunctioningStatus.ToString()) = 0 Then
+                If l_Structures.ProbeEndPulseFunctioningStatus = 1 And _
+                    l_Structures.LevelPulseFunctioningStatus = 0 Then
 
                     m_ErrorTrends.ErrorTrends(3).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(3).Values(l_Index) = False
                 End If
                 ' Reference Pulse error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.PulsesStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(4).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(4).Values(l_Index) = False
                 End If
                 ' Level Lost error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H2) = &H2 Then
+                If (l_Structures.PulsesStatus And &H2) = &H2 Then
                     m_ErrorTrends.ErrorTrends(5).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(5).Values(l_Index) = False
                 End If
                 ' Measurement Old
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.VoltageStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(6).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(6).Values(l_Index) = False
                 End If
                 ' Tank Overfilled error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.PulsesStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(7).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(7).Values(l_Index) = False
                 End If
                 ' Tank Empty Error
-                If (Integer.Parse(l_Structures.PulsesStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.PulsesStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(8).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(8).Values(l_Index) = False
                 End If
                 ' Converter Voltage Error
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.VoltageStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(9).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(9).Values(l_Index) = False
                 End If
                 ' Sensor Voltage Error
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H2) = &H2 Then
+                If (l_Structures.VoltageStatus And &H2) = &H2 Then
                     m_ErrorTrends.ErrorTrends(10).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(10).Values(l_Index) = False
                 End If
                 ' Current Output Drift
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.HardwareStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(11).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(11).Values(l_Index) = False
                 End If
                 ' Oscillator Frequency Failure
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H80) = &H80 Then
+                If (l_Structures.HardwareStatus And &H80) = &H80 Then
                     m_ErrorTrends.ErrorTrends(12).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(12).Values(l_Index) = False
                 End If
                 ' Converter EEPROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.HardwareStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(13).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(13).Values(l_Index) = False
                 End If
                 ' Converter RAM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H2) = &H2 Then
+                If (l_Structures.HardwareStatus And &H2) = &H2 Then
                     m_ErrorTrends.ErrorTrends(14).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(14).Values(l_Index) = False
                 End If
                 ' Converter ROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.HardwareStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(15).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(15).Values(l_Index) = False
                 End If
                 ' Sensor EEPROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.HardwareStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(16).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(16).Values(l_Index) = False
                 End If
                 ' Sensor RAM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.HardwareStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(17).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(17).Values(l_Index) = False
                 End If
                 ' Sensor ROM Error
-                If (Integer.Parse(l_Structures.HardwareStatus.ToString()) And &H20) = &H20 Then
+                If (l_Structures.HardwareStatus And &H20) = &H20 Then
                     m_ErrorTrends.ErrorTrends(18).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(18).Values(l_Index) = False
                 End If
                 ' Temperature Out of range
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.VoltageStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(19).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(19).Values(l_Index) = False
                 End If
                 ' Sensor Processing Failure
-                If (Integer.Parse(l_Structures.VoltageStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.VoltageStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(20).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(20).Values(l_Index) = False
                 End If
 
                 ' Flange Lost
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H1) = &H1 Then
+                If (l_Structures.LevelMeasureStatus And &H1) = &H1 Then
                     m_ErrorTrends.ErrorTrends(21).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(21).Values(l_Index) = False
                 End If
                 ' Reference Position Outside Range
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H10) = &H10 Then
+                If (l_Structures.LevelMeasureStatus And &H10) = &H10 Then
                     m_ErrorTrends.ErrorTrends(22).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(22).Values(l_Index) = False
                 End If
                 ' Audio Signal Offset Outside Range
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H20) = &H20 Then
+                If (l_Structures.LevelMeasureStatus And &H20) = &H20 Then
                     m_ErrorTrends.ErrorTrends(23).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(23).Values(l_Index) = False
                 End If
                 ' Temp below -35°C 
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.LevelMeasureStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(24).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(24).Values(l_Index) = False
                 End If
                 ' Temp Above +75°C
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H80) = &H80 Then
+                If (l_Structures.LevelMeasureStatus And &H80) = &H80 Then
                     m_ErrorTrends.ErrorTrends(25).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(25).Values(l_Index) = False
                 End If
                 ' Temperature Out Of Range
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(26).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(26).Values(l_Index) = False
                 End If
                 ' Local operation
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H20) = &H20 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H20) = &H20 Then
                     m_ErrorTrends.ErrorTrends(27).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(27).Values(l_Index) = False
                 End If
                 ' Tank Empty warning
-                If (Integer.Parse(l_Structures.AdditionnalMeasureStatus.ToString()) And &H40) = &H40 Then
+                If (l_Structures.AdditionnalMeasureStatus And &H40) = &H40 Then
                     m_ErrorTrends.ErrorTrends(28).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(28).Values(l_Index) = False
                 End If
 
                 ' Snapshot Invalid
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H4) = &H4 Then
+                If (l_Structures.LevelMeasureStatus And &H4) = &H4 Then
                     m_ErrorTrends.ErrorTrends(29).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(29).Values(l_Index) = False
                 End If
                 ' Auto probe length calib not valid
-                If (Integer.Parse(l_Structures.LevelMeasureStatus.ToString()) And &H8) = &H8 Then
+                If (l_Structures.LevelMeasureStatus And &H8) = &H8 Then
                     m_ErrorTrends.ErrorTrends(30).Values(l_Index) = True
                 Else
                     m_ErrorTrends.ErrorTrends(30).Values(l_Index) = False
