@@ -46,18 +46,15 @@ Partial Public Class CMeasurementValues
         Dim l_retString As String = ""
         Dim l_feet As Double
         Dim l_inch As Double
-        Dim l_ticth_inch As Double
-        Dim l_ticth_mm As Double
-        Dim l_mille_mm As Double
+        Dim l_restInches As Double
+        Dim l_wholeInches As Double
+        Dim l_parts As Double
         Dim l_meters As Double
         Dim l_centimeters As Double
-        Dim l_millimeters As Double
         Dim l_inches As Double
         Dim l_foot As Double
-        Dim l_helper_inch As Double
-        Dim l_helper_mm As Double
-        Dim l_helper_int_inch As Double
-        Dim l_helper_int_mm As Double
+        Dim l_inchFraction As Double
+        Dim l_partFraction As Double
 
         Select Case a_OutputFormat
             Case 0  'meters
@@ -76,27 +73,25 @@ Partial Public Class CMeasurementValues
                 l_retString = l_foot.ToString("0.##;-0.##;0.##") + " ft"
             Case 5  'feet'inch
                 l_inch = a_value / 25.4
-                ' Here l_feet holds the inches left over within the last foot, l_meters the whole
-                ' feet, l_centimeters the whole inches and l_millimeters the whole sixteenths.
-                ' E.g. 1000 mm is 39.37 inch, giving "3' 3'' 5/16''"; fractions are cut off, not
-                ' rounded.
-                l_feet = (l_inch Mod 12)
-                l_helper_inch = (l_feet Mod 1)
-                l_helper_mm = (l_helper_inch * 16) Mod 1
-                l_meters = (l_inch - l_feet) / 12
-                l_centimeters = l_feet - l_helper_inch
-                l_millimeters = l_helper_inch * 16 - l_helper_mm
-                l_retString = l_meters.ToString("0;0;0") + "' " + l_centimeters.ToString("0;0;0") + "'' " + l_millimeters.ToString("0;0;0") + "/16''"
+                ' Whole feet, whole inches and whole sixteenths. E.g. 1000 mm is 39.37 inch,
+                ' giving "3' 3'' 5/16''"; fractions are cut off, not rounded.
+                l_restInches = (l_inch Mod 12)
+                l_inchFraction = (l_restInches Mod 1)
+                l_partFraction = (l_inchFraction * 16) Mod 1
+                l_feet = (l_inch - l_restInches) / 12
+                l_wholeInches = l_restInches - l_inchFraction
+                l_parts = l_inchFraction * 16 - l_partFraction
+                l_retString = l_feet.ToString("0;0;0") + "' " + l_wholeInches.ToString("0;0;0") + "'' " + l_parts.ToString("0;0;0") + "/16''"
             Case 6  'feet'inch
-                l_mille_mm = a_value / 25.4
-                l_feet = (l_mille_mm Mod 12)
-                l_helper_inch = (l_feet Mod 1)
+                l_inch = a_value / 25.4
+                l_restInches = (l_inch Mod 12)
+                l_inchFraction = (l_restInches Mod 1)
                 ' The same split as above, but in thirty-seconds of an inch.
-                l_helper_mm = (l_helper_inch * 32) Mod 1
-                l_meters = (l_mille_mm - l_feet) / 12
-                l_centimeters = l_feet - l_helper_inch
-                l_millimeters = l_helper_inch * 32 - l_helper_mm
-                l_retString = l_meters.ToString("0;0;0") + "' " + l_centimeters.ToString("0;0;0") + "'' " + l_millimeters.ToString("0;0;0") + "/32''"
+                l_partFraction = (l_inchFraction * 32) Mod 1
+                l_feet = (l_inch - l_restInches) / 12
+                l_wholeInches = l_restInches - l_inchFraction
+                l_parts = l_inchFraction * 32 - l_partFraction
+                l_retString = l_feet.ToString("0;0;0") + "' " + l_wholeInches.ToString("0;0;0") + "'' " + l_parts.ToString("0;0;0") + "/32''"
         End Select
         Return l_retString
     End Function
@@ -305,12 +300,12 @@ Partial Public Class CMeasurementValues
 
         level = 0
         distance = 0
-        levelVolume = 0
-        ullageVolume = 0
+        LevelVolume = 0
+        UllageVolume = 0
         reflection = 0
         ' Starts at 4 mA, which maps to 0 on the current bar.
         current1 = 4.0
-        uLLageVol = 0
+        UllageVol = 0
 
         ' With no samples the defaults above are shown: every bar is at MIN_VALUE, current reads 4
         ' mA, and labels use display unit 0.
@@ -323,9 +318,9 @@ Partial Public Class CMeasurementValues
                 ' The last point of the conversion table is the full-range volume for both the
                 ' level volume and the ullage volume bars; with fewer than two points it stays 0.
                 If .PointsNum > 1 Then
-                    uLLageVol = .Volume(.PointsNum - 1)
+                    UllageVol = .Volume(.PointsNum - 1)
                 Else
-                    uLLageVol = 0
+                    UllageVol = 0
                 End If
             End With
             ' The header shows the timestamp of the sample being displayed.
@@ -342,20 +337,20 @@ Partial Public Class CMeasurementValues
             distance = nd.valDistance
             ' The distance bar runs from the blocking distance to the probe length, e.g. 0.2 m and
             ' 2.2 m with a distance of 1200 mm give (1200 - 200) * 100 / 2000 = 50.
-            l_MinimumMillimeters = GetLengthValueInMillimeters(configuration.BlockingDistance, configuration.LengthUnit)
-            l_MaximumMillimeters = GetLengthValueInMillimeters(configuration.ProbeLength, configuration.LengthUnit)
+            l_minimumMillimeters = GetLengthValueInMillimeters(configuration.BlockingDistance, configuration.LengthUnit)
+            l_maximumMillimeters = GetLengthValueInMillimeters(configuration.ProbeLength, configuration.LengthUnit)
             l_distanceUnit = configuration.DisplayLengthUnit
 
-            levelVolume = nd.valVolume
+            LevelVolume = nd.valVolume
             l_minimumLiters = 0
             ' Volumes are compared in liters, e.g. a last conversion volume of 10 in unit 43 gives
             ' 10000 l, so a level volume of 2500 gives 25.
-            l_maximumLiters = GetVolumeValueInLiter(uLLageVol, configuration.ConversionUnit)
+            l_maximumLiters = GetVolumeValueInLiter(UllageVol, configuration.ConversionUnit)
             l_maximumVolumeUnit = configuration.DisplayVolumeUnit
 
-            ullageVolume = nd.valUllage
+            UllageVolume = nd.valUllage
             l_GaugeMinimumLiters = 0
-            l_GaugeMaximumLiters = GetVolumeValueInLiter(uLLageVol, configuration.ConversionUnit)
+            l_GaugeMaximumLiters = GetVolumeValueInLiter(UllageVol, configuration.ConversionUnit)
             l_GaugeMaximumUnit = configuration.DisplayVolumeUnit
 
             reflection = nd.valEpsilonR_Used
@@ -376,21 +371,21 @@ Partial Public Class CMeasurementValues
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Item(0).Y(0) = MIN_VALUE
         End If
         Me.C1Chart1.ChartLabels.LabelsCollection.Item(1).Text = m_DistanceTranslation.Replace("{$VALUE}", "[" + GetLengthValueString(distance, l_distanceUnit) + "]")
-        l_value = ((distance - l_MinimumMillimeters) * 100.0) / (l_MaximumMillimeters - l_MinimumMillimeters)
+        l_value = ((distance - l_minimumMillimeters) * 100.0) / (l_maximumMillimeters - l_minimumMillimeters)
         If Not (l_value < MIN_VALUE) Then
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Item(0).Y(1) = l_value
         Else
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Item(0).Y(1) = MIN_VALUE
         End If
-        Me.C1Chart1.ChartLabels.LabelsCollection.Item(2).Text = m_VolumeTranslation.Replace("{$VALUE}", "[" + GetVolumeValueString(levelVolume, l_maximumVolumeUnit) + "]")
-        l_value = ((levelVolume - l_MinimumLiters) * 100.0) / (l_MaximumLiters - l_MinimumLiters)
+        Me.C1Chart1.ChartLabels.LabelsCollection.Item(2).Text = m_VolumeTranslation.Replace("{$VALUE}", "[" + GetVolumeValueString(LevelVolume, l_maximumVolumeUnit) + "]")
+        l_value = ((LevelVolume - l_minimumLiters) * 100.0) / (l_maximumLiters - l_minimumLiters)
         If Not (l_value < MIN_VALUE) Then
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Item(0).Y(2) = l_value
         Else
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Item(0).Y(2) = MIN_VALUE
         End If
-        Me.C1Chart1.ChartLabels.LabelsCollection.Item(3).Text = m_UllageTranslation.Replace("{$VALUE}", "[" + GetVolumeValueString(ullageVolume, l_GaugeMaximumUnit) + "]")
-        l_value = ((ullageVolume - l_GaugeMinimumLiters) * 100.0) / (l_GaugeMaximumLiters - l_GaugeMinimumLiters)
+        Me.C1Chart1.ChartLabels.LabelsCollection.Item(3).Text = m_UllageTranslation.Replace("{$VALUE}", "[" + GetVolumeValueString(UllageVolume, l_GaugeMaximumUnit) + "]")
+        l_value = ((UllageVolume - l_GaugeMinimumLiters) * 100.0) / (l_GaugeMaximumLiters - l_GaugeMinimumLiters)
         If Not (l_value < MIN_VALUE) Then
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Item(0).Y(3) = l_value
         Else
@@ -423,7 +418,7 @@ Partial Public Class CMeasurementValues
 
             Case 44  'feet
                 Return a_value * 304.8
-            Case 45  'meter
+            Case METER_UNIT_CODE
                 Return a_value * 1000.0
             Case 47  'inch
                 Return a_value * 25.4
@@ -458,7 +453,7 @@ Partial Public Class CMeasurementValues
             ' GetLengthValueInMillimeters.
             Case 44
                 Return a_value * 304.8
-            Case 45
+            Case METER_UNIT_CODE
                 Return a_value * 1000.0
             Case 47
                 Return a_value * 25.4
