@@ -29,7 +29,7 @@ Partial Class CExportImport_3
 		Me.lbl_Step1_Header = New System.Windows.Forms.Label()
 		Me.pnl_DataSelector = New System.Windows.Forms.Panel()
 		Me.lblSelectCalibData = New System.Windows.Forms.Label()
-		Me.Button1 = New System.Windows.Forms.Button()
+		Me.btnSelectAllAllowed = New System.Windows.Forms.Button()
 		Me.txtEnterPassword = New System.Windows.Forms.TextBox()
 		Me.cbSelectAll = New System.Windows.Forms.CheckBox()
 		Me.cbCalibData = New System.Windows.Forms.CheckBox()
@@ -160,7 +160,7 @@ Partial Class CExportImport_3
 		Me.pnl_DataSelector.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
 				Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 		Me.pnl_DataSelector.Controls.Add(Me.lblSelectCalibData)
-		Me.pnl_DataSelector.Controls.Add(Me.Button1)
+		Me.pnl_DataSelector.Controls.Add(Me.btnSelectAllAllowed)
 		Me.pnl_DataSelector.Controls.Add(Me.txtEnterPassword)
 		Me.pnl_DataSelector.Controls.Add(Me.cbSelectAll)
 		Me.pnl_DataSelector.Controls.Add(Me.cbCalibData)
@@ -186,15 +186,15 @@ Partial Class CExportImport_3
 		Me.lblSelectCalibData.Text = "To select the Service and Calibration Data please enter the Service Password by " & _
 	"using keys 1,2,3 and 4 at the keyboard."
 		'
-		'Button1
+		'btnSelectAllAllowed
 		'
-		Me.Button1.BackColor = System.Drawing.Color.FromArgb(CType(CType(203, Byte), Integer), CType(CType(225, Byte), Integer), CType(CType(241, Byte), Integer))
-		Me.Button1.ForeColor = System.Drawing.Color.Black
-		Me.Button1.Location = New System.Drawing.Point(0, 5)
-		Me.Button1.Name = "Button1"
-		Me.Button1.Size = New System.Drawing.Size(12, 12)
-		Me.Button1.TabIndex = 25
-		Me.Button1.UseVisualStyleBackColor = False
+		Me.btnSelectAllAllowed.BackColor = System.Drawing.Color.FromArgb(CType(CType(203, Byte), Integer), CType(CType(225, Byte), Integer), CType(CType(241, Byte), Integer))
+		Me.btnSelectAllAllowed.ForeColor = System.Drawing.Color.Black
+		Me.btnSelectAllAllowed.Location = New System.Drawing.Point(0, 5)
+		Me.btnSelectAllAllowed.Name = "btnSelectAllAllowed"
+		Me.btnSelectAllAllowed.Size = New System.Drawing.Size(12, 12)
+		Me.btnSelectAllAllowed.TabIndex = 25
+		Me.btnSelectAllAllowed.UseVisualStyleBackColor = False
 		'
 		'txtEnterPassword
 		'
@@ -435,7 +435,7 @@ Partial Class CExportImport_3
     Friend WithEvents pnl_Step1 As System.Windows.Forms.Panel
     Friend WithEvents pnl_DataSelector As System.Windows.Forms.Panel
     Friend WithEvents lblSelectCalibData As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnSelectAllAllowed As System.Windows.Forms.Button
     Friend WithEvents txtEnterPassword As System.Windows.Forms.TextBox
     Friend WithEvents cbSelectAll As System.Windows.Forms.CheckBox
     Friend WithEvents cbCalibData As System.Windows.Forms.CheckBox

@@ -204,7 +204,7 @@ Public Class CExportImport_3
 					' communication item. When disabled it is also unticked, so an earlier tick is
 					' not carried along.
 					cbxExportES.Visible = True
-					cbxExportES.Enabled = If(m_FunctionArguments(0).CommunicationItem = "", False, True)
+					cbxExportES.Enabled = m_FunctionArguments(0).CommunicationItem <> ""
 					If cbxExportES.Enabled = False Then cbxExportES.Checked = False
 					lbl_ExportInfo.Visible = True
 				End If
@@ -394,7 +394,6 @@ Public Class CExportImport_3
 	Private Function DoImport(ByVal a_Cfg As CDeviceTrendStructures.SConfiguration, _
 							ByVal a_Conv As CDeviceTrendStructures.SConversion, _
 							ByVal a_DevId As CDeviceTrendStructures.SDeviceID) As Boolean
-		Dim l_StrData As String = ""
 		Dim l_PointIndex As Integer
 
 		Try
@@ -511,11 +510,10 @@ Public Class CExportImport_3
 				m_FunctionArguments(CFG_PRMS_OFFSET + 33).DoubleValue = a_Cfg.InterfaceMiniLayer
 			End If
 
-			' Slots 5 and 6 are CFG_PRMS_OFFSET+1 and +2, the length and conversion units. They
-			' are copied after the imports above, so the "previous" slots receive any unit just
-			' loaded from the file.
-			m_FunctionArguments(PREVIOUS_LENGTH_UNIT_CODE).IntValue = m_FunctionArguments(5).IntValue
-			m_FunctionArguments(PREVIOUS_CONVERSION_UNIT_CODE).IntValue = m_FunctionArguments(6).IntValue
+			' The length and conversion units are copied after the imports above, so the
+			' "previous" slots receive any unit just loaded from the file.
+			m_FunctionArguments(PREVIOUS_LENGTH_UNIT_CODE).IntValue = m_FunctionArguments(CFG_PRMS_OFFSET + 1).IntValue
+			m_FunctionArguments(PREVIOUS_CONVERSION_UNIT_CODE).IntValue = m_FunctionArguments(CFG_PRMS_OFFSET + 2).IntValue
 
 			' The firmware and serial header is written on every import, whichever groups were
 			' ticked.
@@ -534,7 +532,6 @@ Public Class CExportImport_3
 	Private Function DoImportOldFunction(ByVal a_Cfg As CDeviceTrendStructures.SConfiguration, _
 							ByVal a_Conv As CDeviceTrendStructures.SConversion, _
 							ByVal a_DevId As CDeviceTrendStructures.SDeviceID) As Boolean
-		Dim l_StrData As String = ""
 		Dim l_PointIndex As Integer
 
 		Try
@@ -640,8 +637,8 @@ Public Class CExportImport_3
 				Me.FunctionArguments(CFG_PRMS_OFFSET + 33).DoubleValue = a_Cfg.InterfaceMiniLayer
 			End If
 
-			Me.FunctionArguments(PREVIOUS_LENGTH_UNIT_CODE).IntValue = Me.FunctionArguments(5).IntValue
-			Me.FunctionArguments(PREVIOUS_CONVERSION_UNIT_CODE).IntValue = Me.FunctionArguments(6).IntValue
+			Me.FunctionArguments(PREVIOUS_LENGTH_UNIT_CODE).IntValue = Me.FunctionArguments(CFG_PRMS_OFFSET + 1).IntValue
+			Me.FunctionArguments(PREVIOUS_CONVERSION_UNIT_CODE).IntValue = Me.FunctionArguments(CFG_PRMS_OFFSET + 2).IntValue
 
 			Me.FunctionArguments(FIRMWARE_VERSION).Value = a_DevId.FirmwareVersionConverter
 			Me.FunctionArguments(FIRMWARE_VERSION + 1).Value = a_DevId.FirmwareVersionSensor
@@ -661,25 +658,24 @@ Public Class CExportImport_3
 
 		If cbConfigData.Checked = True Then
 			' Old-format files pass 10 arguments to the unit conversion and current files pass 8.
-			' Both lists start with the constant and the length unit in slot 5.
+			' Both lists start with the constant and the length unit.
 			If m_IsThisConfigAnOldVersion Then
 				ReDim l_args(9)
 				l_args(0) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS)
-				l_args(1) = m_FunctionArguments(5)
+				l_args(1) = m_FunctionArguments(CFG_PRMS_OFFSET + 1)
 				l_args(2) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 1)
 				l_args(3) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 2)
 				l_args(4) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 3)
 				l_args(5) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 4)
 				l_args(6) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 5)
 				l_args(7) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 6)
-				' Slots 38 and 39 are CFG_PRMS_OFFSET+34 and +35, the first two of the block that
-				' DoImport writes only for current-format files.
-				l_args(8) = m_FunctionArguments(38)
-				l_args(9) = m_FunctionArguments(39)
+				' The first two of the block that DoImport writes only for current-format files.
+				l_args(8) = m_FunctionArguments(CFG_PRMS_OFFSET + 34)
+				l_args(9) = m_FunctionArguments(CFG_PRMS_OFFSET + 35)
 			Else
 				ReDim l_args(7)
 				l_args(0) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS)
-				l_args(1) = m_FunctionArguments(5)
+				l_args(1) = m_FunctionArguments(CFG_PRMS_OFFSET + 1)
 				l_args(2) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 1)
 				l_args(3) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 2)
 				l_args(4) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 3)
@@ -690,7 +686,7 @@ Public Class CExportImport_3
 		ElseIf (cbServiceData.Checked Or cbCalibData.Checked) Then
 			ReDim l_args(2)
 			l_args(0) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS)
-			l_args(1) = m_FunctionArguments(5)
+			l_args(1) = m_FunctionArguments(CFG_PRMS_OFFSET + 1)
 
 			l_args(2) = m_FunctionArguments(UNIT_DEPENDENT_CONSTANTS + 1)
 			' l_args(2) refers to the same argument object as slot UNIT_DEPENDENT_CONSTANTS+1.
@@ -819,16 +815,13 @@ Public Class CExportImport_3
 		End With
 	End Sub
 
-	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+	Private Sub btnSelectAllAllowed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAllAllowed.Click
 		cbConfigData.Checked = True
 		cbConversionData.Checked = True
 		' Ticks every group the user may currently choose.
 		cbEmptySpectrum.Checked = cbEmptySpectrum.Enabled
 		cbServiceData.Checked = cbServiceData.Enabled
 		cbCalibData.Checked = cbCalibData.Enabled
-		If m_ServicePasswordEntered = True Then
-
-		End If
 	End Sub
 
 	Private Sub txtEnterPassword_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtEnterPassword.TextChanged
@@ -873,9 +866,6 @@ Public Class CExportImport_3
 	End Sub
 
 	Private Sub JobFinished(ByVal a_Reason As CHartBlockTransfer.eJobFinishedReason) Handles HBT_1.JobFinished
-		Dim l_Header As String = Translator.GetEntry("ExpImp_Header")
-		Dim l_UploadFailed As String = Translator.GetEntry("msg_ES_UploadFailed")
-
 		HBT_1.Visible = False
 		' The wizard first falls back to Step0 and moves to Step2 only when the spectrum check
 		' reports correct or not present. Any other check result leaves it on Step0 with no
