@@ -166,7 +166,6 @@ Namespace Functions
             '1 - BlockDistance Mode
             '2 - Block Distance Value
 
-            Dim minimum As Double = 0.0
             Try
                 ' The message and the correction happen only in mode 0 with minimum < value. The
                 ' minimum is then overwritten with the value, after the user has acknowledged the
@@ -297,7 +296,7 @@ Namespace Functions
                     strResult = V_Min.ToString.Replace(",", ".") & ".." & V_Max.ToString.Replace(",", ".")
 
                 Else
-                    Dim V_Max, V_Min As Double
+                    Dim V_Min As Double
                     V_Min = 0.0
                     ' Unmarked devices use argument 1 as the upper limit directly.
                     strResult = V_Min.ToString.Replace(",", ".") & ".." & a_args(1).DoubleValue.ToString.Replace(",", ".")
