@@ -27,9 +27,7 @@ Public Class CFunctionCalls
         'The two following variables are used to complete an array of parameters in the XML file
         a_args(0).Value = a_args(1).Value
 
-        Dim retValue As Boolean = True
-
-        Return retValue
+        Return True
 
     End Function
 
