@@ -435,30 +435,30 @@ Public Class CExportImport_3
 					'TFT005 specific parameters
 					m_FunctionArguments(CFG_PRMS_OFFSET + 34).DoubleValue = a_Cfg.DetectionDelay
 					m_FunctionArguments(CFG_PRMS_OFFSET + 35).DoubleValue = a_Cfg.DynamicSnapshotSize
-					m_FunctionArguments(CFG_PRMS_OFFSET + 36).IntValue = System.Convert.ToInt32(a_Cfg.SnapshotMode)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 37).IntValue = System.Convert.ToInt32(a_Cfg.AutoProbeEnable)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 38).IntValue = System.Convert.ToInt32(a_Cfg.ProbeType)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 39).IntValue = System.Convert.ToInt32(a_Cfg.EntireSearchMode)
+					m_FunctionArguments(CFG_PRMS_OFFSET + 36).IntValue = a_Cfg.SnapshotMode
+					m_FunctionArguments(CFG_PRMS_OFFSET + 37).IntValue = a_Cfg.AutoProbeEnable
+					m_FunctionArguments(CFG_PRMS_OFFSET + 38).IntValue = a_Cfg.ProbeType
+					m_FunctionArguments(CFG_PRMS_OFFSET + 39).IntValue = a_Cfg.EntireSearchMode
 					m_FunctionArguments(CFG_PRMS_OFFSET + 40).DoubleValue = a_Cfg.MinimumWindow
-					m_FunctionArguments(CFG_PRMS_OFFSET + 41).IntValue = System.Convert.ToInt32(a_Cfg.EmptyAlarm)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 42).IntValue = System.Convert.ToInt32(a_Cfg.Option1)
+					m_FunctionArguments(CFG_PRMS_OFFSET + 41).IntValue = a_Cfg.EmptyAlarm
+					m_FunctionArguments(CFG_PRMS_OFFSET + 42).IntValue = a_Cfg.Option1
 					m_FunctionArguments(CFG_PRMS_OFFSET + 43).DoubleValue = a_Cfg.Option2
 					m_FunctionArguments(CFG_PRMS_OFFSET + 44).DoubleValue = a_Cfg.Option3
 					m_FunctionArguments(CFG_PRMS_OFFSET + 45).DoubleValue = a_Cfg.Option4
 					m_FunctionArguments(CFG_PRMS_OFFSET + 46).DoubleValue = a_Cfg.Option5
-					m_FunctionArguments(CFG_PRMS_OFFSET + 47).IntValue = System.Convert.ToInt32(a_Cfg.Option6)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 48).IntValue = System.Convert.ToInt32(a_Cfg.Option7)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 49).IntValue = System.Convert.ToInt32(a_Cfg.Option8)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 50).IntValue = System.Convert.ToInt32(a_Cfg.Option9)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 51).IntValue = System.Convert.ToInt32(a_Cfg.Option10)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 52).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt1_ref)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 53).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt1_corr)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 54).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt2_ref)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 55).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt2_corr)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 56).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt3_ref)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 57).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt3_corr)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 58).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt4_ref)
-					m_FunctionArguments(CFG_PRMS_OFFSET + 59).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt4_corr)
+					m_FunctionArguments(CFG_PRMS_OFFSET + 47).IntValue = a_Cfg.Option6
+					m_FunctionArguments(CFG_PRMS_OFFSET + 48).IntValue = a_Cfg.Option7
+					m_FunctionArguments(CFG_PRMS_OFFSET + 49).IntValue = a_Cfg.Option8
+					m_FunctionArguments(CFG_PRMS_OFFSET + 50).IntValue = a_Cfg.Option9
+					m_FunctionArguments(CFG_PRMS_OFFSET + 51).IntValue = a_Cfg.Option10
+					m_FunctionArguments(CFG_PRMS_OFFSET + 52).IntValue = a_Cfg.LinearityPt1_ref
+					m_FunctionArguments(CFG_PRMS_OFFSET + 53).IntValue = a_Cfg.LinearityPt1_corr
+					m_FunctionArguments(CFG_PRMS_OFFSET + 54).IntValue = a_Cfg.LinearityPt2_ref
+					m_FunctionArguments(CFG_PRMS_OFFSET + 55).IntValue = a_Cfg.LinearityPt2_corr
+					m_FunctionArguments(CFG_PRMS_OFFSET + 56).IntValue = a_Cfg.LinearityPt3_ref
+					m_FunctionArguments(CFG_PRMS_OFFSET + 57).IntValue = a_Cfg.LinearityPt3_corr
+					m_FunctionArguments(CFG_PRMS_OFFSET + 58).IntValue = a_Cfg.LinearityPt4_ref
+					m_FunctionArguments(CFG_PRMS_OFFSET + 59).IntValue = a_Cfg.LinearityPt4_corr
 				End If
 			End If
 
@@ -570,30 +570,30 @@ Public Class CExportImport_3
 					'TFT005 specific parameters
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 34).DoubleValue = a_Cfg.DetectionDelay
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 35).DoubleValue = a_Cfg.DynamicSnapshotSize
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 36).IntValue = System.Convert.ToInt32(a_Cfg.SnapshotMode)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 37).IntValue = System.Convert.ToInt32(a_Cfg.AutoProbeEnable)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 38).IntValue = System.Convert.ToInt32(a_Cfg.ProbeType)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 39).IntValue = System.Convert.ToInt32(a_Cfg.EntireSearchMode)
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 36).IntValue = a_Cfg.SnapshotMode
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 37).IntValue = a_Cfg.AutoProbeEnable
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 38).IntValue = a_Cfg.ProbeType
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 39).IntValue = a_Cfg.EntireSearchMode
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 40).DoubleValue = a_Cfg.MinimumWindow
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 41).IntValue = System.Convert.ToInt32(a_Cfg.EmptyAlarm)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 42).IntValue = System.Convert.ToInt32(a_Cfg.Option1)
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 41).IntValue = a_Cfg.EmptyAlarm
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 42).IntValue = a_Cfg.Option1
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 43).DoubleValue = a_Cfg.Option2
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 44).DoubleValue = a_Cfg.Option3
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 45).DoubleValue = a_Cfg.Option4
 					Me.FunctionArguments(CFG_PRMS_OFFSET + 46).DoubleValue = a_Cfg.Option5
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 47).IntValue = System.Convert.ToInt32(a_Cfg.Option6)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 48).IntValue = System.Convert.ToInt32(a_Cfg.Option7)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 49).IntValue = System.Convert.ToInt32(a_Cfg.Option8)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 50).IntValue = System.Convert.ToInt32(a_Cfg.Option9)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 51).IntValue = System.Convert.ToInt32(a_Cfg.Option10)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 52).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt1_ref)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 53).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt1_corr)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 54).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt2_ref)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 55).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt2_corr)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 56).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt3_ref)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 57).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt3_corr)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 58).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt4_ref)
-					Me.FunctionArguments(CFG_PRMS_OFFSET + 59).IntValue = System.Convert.ToInt32(a_Cfg.LinearityPt4_corr)
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 47).IntValue = a_Cfg.Option6
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 48).IntValue = a_Cfg.Option7
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 49).IntValue = a_Cfg.Option8
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 50).IntValue = a_Cfg.Option9
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 51).IntValue = a_Cfg.Option10
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 52).IntValue = a_Cfg.LinearityPt1_ref
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 53).IntValue = a_Cfg.LinearityPt1_corr
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 54).IntValue = a_Cfg.LinearityPt2_ref
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 55).IntValue = a_Cfg.LinearityPt2_corr
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 56).IntValue = a_Cfg.LinearityPt3_ref
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 57).IntValue = a_Cfg.LinearityPt3_corr
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 58).IntValue = a_Cfg.LinearityPt4_ref
+					Me.FunctionArguments(CFG_PRMS_OFFSET + 59).IntValue = a_Cfg.LinearityPt4_corr
 				End If
 			End If
 
