@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 Imports ha45d701_1_00
 
-''' <summary>J1-J3: the DTM's COM classes as a frame application meets them.</summary>
+''' <summary>The DTM's COM classes as a frame application meets them.</summary>
 Public Class DtmTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports System.Threading
 
-''' <summary>J4-J6: the export/import wizard, driven through its own buttons as a user drives it.</summary>
+''' <summary>The export/import wizard, driven through its own buttons as a user drives it.</summary>
 Public Class ExportImportTests
 
     ''' <summary>The 143 arguments of the wizard, all "0", with the values given by slot.</summary>

@@ -1,6 +1,6 @@
 Imports PrFunc_ha45d701.Functions
 
-''' <summary>J16-J18: the range, value and utility functions that the DTM calls by name.</summary>
+''' <summary>The range, value and utility functions that the DTM calls by name.</summary>
 Public Class FunctionTests
 
     Private ReadOnly m_Env As New CTestEnvironment

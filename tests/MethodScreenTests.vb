@@ -1,4 +1,4 @@
-''' <summary>J8-J15: the method screens that CMethods returns.</summary>
+''' <summary>The method screens that CMethods returns.</summary>
 Public Class MethodScreenTests
 
     Private Shared Function Open(ByVal a_Method As String, ByVal a_Args() As IFunctionArgument, ByVal a_Env As IAppEnvironment) As Control

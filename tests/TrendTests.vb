@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>J7: the device trend window fed from records files.</summary>
+''' <summary>The device trend window fed from records files.</summary>
 Public Class TrendTests
 
     Private Shared ReadOnly Start As New Date(2026, 12, 15, 10, 0, 0)
